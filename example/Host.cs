@@ -7,7 +7,7 @@ using Godot;
 
 public class Host
 {
-    public const int FramesPerSecond = 60;
+    private const int FramesPerSecond = 60;
     private static readonly string[] actions = { "move_up", "move_right", "move_down", "move_left", "interact", "mute" };
 
     public readonly SceneTree Tree = new();
@@ -57,7 +57,7 @@ public class Host
 
     public T Get<T>(string path) where T : Node => main.GetNode<T>(path);
 
-    public void Run(double seconds)
+    private void Run(double seconds)
     {
         for (int frame = 0; frame < (int)Math.Round(seconds * FramesPerSecond); frame++)
             Tree.Frame(1.0 / FramesPerSecond);
@@ -103,7 +103,6 @@ public class Host
     {
         static string Path(Resource resource) => resource?.ResourcePath ?? "none";
         string Shown(string path) => Get<CanvasItem>(path).Visible ? "shown" : "hidden";
-        var ui = Get<UI>("UI");
         var sprite = Get<AnimatedSprite2D>("Player/AnimatedSprite2D");
         var orders = Get<Node>("UI/Orders").GetChildren().Cast<TextureRect>()
             .Select(order => $"[{Path(order.Texture)} {order.TooltipText.Trim()}]");

@@ -1,8 +1,6 @@
 '------------------------------------------------------------------------------
 ' Strongly typed access to Resource1.resx, written as the resource designer would.
 '------------------------------------------------------------------------------
-Option Strict On
-Option Explicit On
 
 Namespace My.Resources
 

@@ -2,8 +2,6 @@
 ' The start of the program, written as the application designer would:
 ' My.Application opens frmMain as its main form.
 '------------------------------------------------------------------------------
-Option Strict On
-Option Explicit On
 
 Namespace My
 
