@@ -11,7 +11,7 @@ public class GodotObject
 {
     // Sets a member by name, as the engine does with the values a scene gives exported members.
     public void Set(string property, object value) =>
-        GetType().GetField(property, BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic)
+        GetType().GetField(property, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic)
             .SetValue(this, value);
 }
 
@@ -150,7 +150,6 @@ public class CanvasItem : Node
 
 public class Node2D : CanvasItem
 {
-    public Vector2 Position { get; set; }
     public Vector2 Scale { get; set; } = new(1, 1);
     public float RotationDegrees { get; set; }
 }
