@@ -14,7 +14,6 @@ public partial class Orders : Node2D
 
 	private int totalOrders = 0;
 
-	[Export]
 	private static Timer orderTimer;
 
 	[Export]

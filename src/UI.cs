@@ -31,8 +31,8 @@ public partial class UI : CanvasLayer{
 	static UI ui;
 	static PackedScene packedIcon;
 
-	[Export] static Label scoreLabel;
-	[Export] static VBoxContainer orderDisplay;
+	static Label scoreLabel;
+	static VBoxContainer orderDisplay;
     [Export] PanelContainer startScreen;
 	bool itsover = false;
     [Export] AnimatedSprite2D numget;

@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Reflection;
 using Godot;
 using Xunit;
 
@@ -52,6 +53,15 @@ public class GameTests
     {
         CarveFrontOrder();
         Do("exit CarvingTable", "enter Candles", "interact", "exit Candles", "enter CarvingTable", "interact");
+    }
+
+    // The engine's source generators reject an exported static member, so the scripts would not build.
+    [Fact]
+    public void NoExportedMemberIsStatic()
+    {
+        var statics = typeof(Orders).Assembly.GetTypes()
+            .SelectMany(type => type.GetFields(BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic));
+        Assert.DoesNotContain(statics, field => field.IsDefined(typeof(ExportAttribute)));
     }
 
     [Fact]
