@@ -11,12 +11,6 @@ Namespace My.Resources
 
         Private Shared resourceMan As Global.System.Resources.ResourceManager
 
-        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
-
-        Friend Sub New()
-            MyBase.New()
-        End Sub
-
         Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
@@ -26,48 +20,39 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
-            Get
-                Return resourceCulture
-            End Get
-            Set
-                resourceCulture = Value
-            End Set
-        End Property
-
         Friend Shared ReadOnly Property HellYes() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("HellYes", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("HellYes"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend Shared ReadOnly Property Rattle() As Global.System.IO.UnmanagedMemoryStream
             Get
-                Return ResourceManager.GetStream("Rattle", resourceCulture)
+                Return ResourceManager.GetStream("Rattle")
             End Get
         End Property
 
         Friend Shared ReadOnly Property skullsound2() As Global.System.IO.UnmanagedMemoryStream
             Get
-                Return ResourceManager.GetStream("skullsound2", resourceCulture)
+                Return ResourceManager.GetStream("skullsound2")
             End Get
         End Property
 
         Friend Shared ReadOnly Property spoopy() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("spoopy", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("spoopy"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend Shared ReadOnly Property X1() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("X1", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("X1"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend Shared ReadOnly Property X2() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("X2", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("X2"), Global.System.Drawing.Bitmap)
             End Get
         End Property
     End Class
