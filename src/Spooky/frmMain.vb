@@ -4,14 +4,14 @@ Public Class frmMain
     Private MouseDownX As Integer
     Private MouseDownY As Integer
 
-    Private Sub PictureBox3_MouseDown(sender As Object, e As MouseEventArgs) Handles picX.MouseDown
+    Private Sub picX_MouseDown(sender As Object, e As MouseEventArgs) Handles picX.MouseDown
         ' X2 shows while pressed and X1 returns on release. The exit itself happens on Click.
         picX.Image = My.Resources.Resource1.X2
     End Sub
-    Private Sub PictureBox3_MouseUp(sender As Object, e As MouseEventArgs) Handles picX.MouseUp
+    Private Sub picX_MouseUp(sender As Object, e As MouseEventArgs) Handles picX.MouseUp
         picX.Image = My.Resources.Resource1.X1
     End Sub
-    Private Sub PictureBox3_Click(sender As Object, e As EventArgs) Handles picX.Click
+    Private Sub picX_Click(sender As Object, e As EventArgs) Handles picX.Click
         Application.Exit()
     End Sub
     Private Sub lblTitle_MouseMove(sender As Object, e As MouseEventArgs) Handles lblTitle.MouseMove
@@ -26,7 +26,7 @@ Public Class frmMain
             MousePosition = Nothing
         End If
     End Sub
-    Private Sub PictureBox2_MouseMove(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseMove
+    Private Sub picTopBar_MouseMove(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseMove
         If IsFormBeingDragged Then
             Dim MousePosition As Point = Nothing
             ' Shares one drag state with the title label, so either control moves the window.
@@ -37,7 +37,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub PictureBox2_MouseDown(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseDown
+    Private Sub picTopBar_MouseDown(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseDown
         If e.Button = MouseButtons.Left Then
             IsFormBeingDragged = True
             MouseDownX = e.X
@@ -53,7 +53,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub PictureBox2_MouseUp(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseUp
+    Private Sub picTopBar_MouseUp(sender As Object, e As MouseEventArgs) Handles picTopBar.MouseUp
         ' Only a left release ends the drag, matching the left-only start.
         If e.Button = MouseButtons.Left Then
             IsFormBeingDragged = False
