@@ -41,11 +41,11 @@ public partial class Player : RigidBody2D
         }
     }
 
-    private Godot.Vector2 direction = new Godot.Vector2(0, 0);
+    private Vector2 direction = new Vector2(0, 0);
     private float speed = 2200f;
-    private Godot.RandomNumberGenerator rng = new Godot.RandomNumberGenerator();
+    private RandomNumberGenerator rng = new RandomNumberGenerator();
 
-    private Godot.Sprite2D carriedItemSprite;
+    private Sprite2D carriedItemSprite;
 
     [Export] private Table carvingTable;
     [Export] private Table sellingTable;
@@ -94,7 +94,7 @@ public partial class Player : RigidBody2D
         bool moved = false;
         // Normalizing keeps diagonal input at the same force as straight input: (1,1) becomes
         // about (0.707,0.707).
-        Godot.Vector2 adjustedMovement = direction.Normalized();
+        Vector2 adjustedMovement = direction.Normalized();
         if(canMove) {
             if(adjustedMovement != Vector2.Zero) {
                 moved = true;
@@ -106,7 +106,7 @@ public partial class Player : RigidBody2D
 
         // The direction is rebuilt from held keys each physics frame, so it is cleared only after
         // HandleAnimation has read its X sign for flipping.
-        direction = new Godot.Vector2(0, 0);
+        direction = new Vector2(0, 0);
     }
 
     private void Test() {
