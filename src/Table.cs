@@ -23,7 +23,7 @@ internal partial class Table : Area2D
         }
     }
     private Item curItem;
-    [Export(PropertyHint.None, "")]
+    [Export]
     private bool isCarvingTable;
     private Sprite2D placedPumpkin;
 

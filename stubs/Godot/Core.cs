@@ -52,12 +52,9 @@ public class RandomNumberGenerator
     public float Randf() => Random.Shared.NextSingle();
 }
 
-public enum PropertyHint { None }
-
 [AttributeUsage(AttributeTargets.Field | AttributeTargets.Property)]
 public sealed class ExportAttribute : Attribute
 {
-    public ExportAttribute(PropertyHint hint = PropertyHint.None, string hintString = "") { }
 }
 
 public static class Input
