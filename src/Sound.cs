@@ -9,8 +9,7 @@ public partial class Sound : AudioStreamPlayer
     }
 
     public static void PlaySound(string sound) {
-        AudioStream audioStream;
-        audioStream = GD.Load<AudioStream>("res://Audio/" + sound + ".mp3");
+        AudioStream audioStream = GD.Load<AudioStream>("res://Audio/" + sound + ".mp3");
         // All sounds share one player, so a new sound cuts off the one already playing.
         _sound.Stream = audioStream;
         _sound.Play();
